@@ -93,7 +93,7 @@ Public Class GetS
         Dim iP As Int16 = GetAll(oPath, "\")
         Dim iIn As Int16, a As String = ""
 
-        If iP = 0 Then
+        If iP <= 1 Then
             a = oPath
         Else
             For iIn = 1 To iP - 1
