@@ -7,10 +7,8 @@ Module Program
             Console.WriteLine(sArg)
             Console.WriteLine("  GetPY:                " & GetS.GetPY(sArg))
             Console.WriteLine("  HzLenV2:              " & GetS.HzLenV2(sArg))
-            If IsNumeric(sArg) Then
-                Console.WriteLine("  BarCode.getautotm:    " & BarCode.getautotm(sArg))
-                Console.WriteLine("  AmountToChineseUpper: " & GetS.AmountToChineseUpper(CDbl(sArg)))
-            End If
+            If Not sArg Like "*[!0-9]*" Then Console.WriteLine("  BarCode.getautotm:    " & BarCode.getautotm(sArg))
+            If IsNumeric(sArg) Then Console.WriteLine("  AmountToChineseUpper: " & GetS.AmountToChineseUpper(CDbl(sArg)))
         Next
     End Sub
 End Module
