@@ -264,7 +264,7 @@ Public Class GetS
         Dim sValue As String = ""
         Try
             sValue = ""
-            ryKey = Registry.LocalMachine.OpenSubKey("Software\" & sKey, True)
+            ryKey = Registry.LocalMachine.OpenSubKey(sMain & "\" & sKey, True)
             sValue = ryKey.GetValue(sGet, "")
             ryKey.Close()
             Return sValue

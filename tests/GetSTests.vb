@@ -112,6 +112,10 @@ Public Class GetSRegistryTests
         Assert.True(GetS.WReg(RegistryHive.LocalMachine, sKey, "版本", "2"))
         Assert.Equal("2", GetS.GetReg("LanriZoBrivoRaTests", "版本"))
         Assert.Equal("", GetS.GetReg("LanriZoBrivoRaTests", "none"))
+        GetS.NewReg("Sys", sKey)
+        Assert.True(GetS.WReg(RegistryHive.LocalMachine, sKey & "\Sys", "端口", "8080"))
+        Assert.Equal("8080", GetS.GetReg("Sys", "端口", sKey))
+        GetS.DregAll(RegistryHive.LocalMachine, sKey, "Sys")
         GetS.DregAll(RegistryHive.LocalMachine, "SOFTWARE", "LanriZoBrivoRaTests")
     End Sub
 End Class
