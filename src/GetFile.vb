@@ -82,10 +82,10 @@ Public Class GetFile
         End If
         sRet = ""
         i = GetS.GetAll(sTmp, ".")
-        If i <= 0 Then
+        If i <= 1 Then
             Return ""
         Else
-            sRet = GetS.Getstring(sTmp, 2, ".", sTmp)
+            sRet = GetS.Getstring(sTmp, i, ".", sTmp)
             Return sRet
         End If
     End Function
@@ -102,10 +102,10 @@ Public Class GetFile
             If sEx = "N" Then
                 sRet = sTmp
                 i = GetS.GetAll(sTmp, ".")
-                If i <= 0 Then
+                If i <= 1 Then
                     Return sTmp
                 Else
-                    sRet = GetS.Getstring(sTmp, 1, ".", sTmp)
+                    sRet = Mid(sTmp, 1, InStrRev(sTmp, ".") - 1)
                     Return sRet
                 End If
             Else

@@ -236,6 +236,8 @@ Public Class GetS
             WReg = True
         Catch ex As Exception
             WReg = False
+        Finally
+            If Not RegistryKeyTest Is Nothing Then RegistryKeyTest.Close()
         End Try
         Return WReg
     End Function
@@ -248,7 +250,7 @@ Public Class GetS
         ' Nothing and the call below throws.
         Dim ryKey As Microsoft.Win32.RegistryKey
         ryKey = Registry.LocalMachine.OpenSubKey(sMain, True)
-        ryKey.CreateSubKey(sKey)
+        ryKey.CreateSubKey(sKey).Close()
         ryKey.Close()
 
     End Sub
@@ -258,13 +260,12 @@ Public Class GetS
     ''' </summary>
     ''' <param name="sMain">SYSTEM|SOFTWARE</param>
     Public Shared Function GetReg(ByVal sKey As String, ByVal sGet As String, Optional ByVal sMain As String = "SOFTWARE") As String
-        ' Any failure, including a missing key or value or no right to open the key for writing,
-        ' returns an empty string.
+        ' Any failure, including a missing key or value, returns an empty string.
         Dim ryKey As Microsoft.Win32.RegistryKey
         Dim sValue As String = ""
         Try
             sValue = ""
-            ryKey = Registry.LocalMachine.OpenSubKey(sMain & "\" & sKey, True)
+            ryKey = Registry.LocalMachine.OpenSubKey(sMain & "\" & sKey)
             sValue = ryKey.GetValue(sGet, "")
             ryKey.Close()
             Return sValue
@@ -306,6 +307,7 @@ Public Class GetS
         ParentRegistryKey = RgKey.OpenSubKey(key, True)
         If Not ParentRegistryKey Is Nothing Then
             ParentRegistryKey.DeleteValue(ValueName, False)
+            ParentRegistryKey.Close()
         End If
     End Sub
 
@@ -344,6 +346,7 @@ Public Class GetS
             ' DeleteSubKey removes only a subkey with no subkeys of its own; one with children
             ' throws. False makes a missing SonKey no error.
             ParentRegistryKey.DeleteSubKey(SonKey, False)
+            ParentRegistryKey.Close()
         End If
     End Sub
 
@@ -387,6 +390,7 @@ Public Class GetS
         Catch exc As Exception
             ErrInfo = exc.Message
         Finally
+            If Not (RegistryKeyTest Is Nothing) Then RegistryKeyTest.Close()
             ' An existing value holding an empty string is also reported as not found.
             If ErrInfo = "" And sReturn = "" Then
                 ErrInfo = "No value found for requested registry key"

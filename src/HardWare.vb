@@ -22,7 +22,7 @@ Public Class HardWare
         Dim processor_instance As ManagementObject
         Dim processor_groop As ManagementObjectCollection = get_processor.GetInstances
         For Each processor_instance In processor_groop
-            Temp = CType(processor_instance.Properties("UniqueId").Value, String)
+            Temp = CType(processor_instance.Properties("ProcessorId").Value, String)
             Return Temp
 
         Next
@@ -49,8 +49,10 @@ Public Class HardWare
         Dim get_instance As New ManagementClass("Win32_NetworkAdapterConfiguration")
         Dim get_groop As ManagementObjectCollection = get_instance.GetInstances()
         For Each instance As ManagementObject In get_groop
-            Temp = CType(instance.Properties("MACAddress").Value, String)
-            Return Temp
+            If CBool(instance.Properties("IPEnabled").Value) Then
+                Temp = CType(instance.Properties("MACAddress").Value, String)
+                Return Temp
+            End If
         Next
         Return Temp
     End Function

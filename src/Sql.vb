@@ -129,11 +129,12 @@ Public Class Sql
         xWhere = sOwhere
         Select Case UCase(sTj)
             Case ">", "=", "<", "<>", ">=", "<="
-                If xWhere <> "" Then xWhere += " And "
-                xWhere = xWhere + " " + sField + " " + sTj + IIf(sType = "V", QuoteSqlString(sValue), sValue)
+                If xWhere <> "" Then xWhere += sLj
+                ' A number is written back from its value, so only a number reaches the SQL.
+                xWhere = xWhere + " " + sField + " " + sTj + If(sType = "V", QuoteSqlString(sValue), Trim(Str(Decimal.Parse(sValue, Globalization.CultureInfo.InvariantCulture))))
             Case "BH", "LIKE"
                 If sType = "V" Then
-                    If xWhere <> "" Then xWhere += " And "
+                    If xWhere <> "" Then xWhere += sLj
                     If strLikeStr = "Y" Then
                         xWhere = xWhere & " " & sField & "  Like N" & QuoteSqlString("%" & sValue & "%")
                     Else
@@ -142,7 +143,7 @@ Public Class Sql
                 End If
             Case "QBH", "QLIKE"
                 If sType = "V" Then
-                    If xWhere <> "" Then xWhere += " And "
+                    If xWhere <> "" Then xWhere += sLj
                     If strLikeStr = "Y" Then
                         xWhere = xWhere & " " & sField & "  Like N" & QuoteSqlString("" & sValue & "%")
                     Else
@@ -151,7 +152,7 @@ Public Class Sql
                 End If
             Case "HBH", "HLIKE"
                 If sType = "V" Then
-                    If xWhere <> "" Then xWhere += " And "
+                    If xWhere <> "" Then xWhere += sLj
                     If strLikeStr = "Y" Then
                         xWhere = xWhere & " " & sField & "  Like N" & QuoteSqlString("%" & sValue)
                     Else
@@ -263,7 +264,7 @@ Public Class Sql
         Dim iCount As Int16
         Dim stmpS As String = "Y"
         iCount = GetS.GetAll(sString, sCut)
-        If iCount <> 2 Then Return sString
+        If iCount <> 2 Then Return sField & "=" & QuoteSqlString(sString)
 
         sWhere = ""
         sValue1 = GetS.Getstring(sString, 1, sCut, "V")

@@ -48,6 +48,8 @@ Public Class GetFileTests
     Public Sub SplitsAWindowsPath()
         Assert.Equal("txt", GetFile.GetFileEx("C:\a\b.txt"))
         Assert.Equal("", GetFile.GetFileEx("C:\a\b"))
+        Assert.Equal("gz", GetFile.GetFileEx("C:\a\b.tar.gz"))
+        Assert.Equal("b.tar", GetFile.GetFileName("C:\a\b.tar.gz"))
         Assert.Equal("b", GetFile.GetFileName("C:\a\b.txt"))
         Assert.Equal("b.txt", GetFile.GetFileName("C:\a\b.txt", "Y"))
         Assert.Equal("C:\a\", GetFile.GetFilePath("C:\a\b.txt"))

@@ -32,6 +32,8 @@ Public Class SqlTests
     Public Sub BuildsConditions()
         Assert.Equal(" A ='x'", Sql.GetTjWhere("A", "", "x"))
         Assert.Equal("B=1 And  A >5", Sql.GetTjWhere("A", "B=1", "5", "N", ">"))
+        Assert.Equal("B=1 Or  A >5", Sql.GetTjWhere("A", "B=1", "5", "N", ">", " Or "))
+        Assert.Throws(Of FormatException)(Function() Sql.GetTjWhere("A", "", "x", "N", ">"))
         Assert.Equal(" A  Like '%x%'", Sql.GetTjWhere("A", "", "x", "V", "BH"))
         Assert.Equal(" A  Like 'x%'", Sql.GetTjWhere("A", "", "x", "V", "QBH"))
         Assert.Equal(" A  Like '%x'", Sql.GetTjWhere("A", "", "x", "V", "HBH"))
@@ -44,6 +46,7 @@ Public Class SqlTests
         Assert.Equal("(A='x' Or (A>='1' and A<='3'))", Sql.GetFhWhere("A", "x,1-3"))
         Assert.Equal("SPNO='00012'", Sql.GetFhWhere("SPNO", "12", iCd:=5, sChar:="0"))
         Assert.Equal("(A>='1' and A<='3')", Sql.GetToTo("A", "1-3"))
-        Assert.Equal("x", Sql.GetToTo("A", "x"))
+        Assert.Equal("A='x'", Sql.GetToTo("A", "x"))
+        Assert.Equal("RQ='2011-01-01'", Sql.GetFhWhere("RQ", "2011-01-01"))
     End Sub
 End Class
