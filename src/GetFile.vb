@@ -1,7 +1,7 @@
 Public Class GetFile
     '拷贝文件夹
     Public Shared Function CopyDirectory(ByVal Src As String, ByVal Dest As String, Optional ByVal bQuiet As Boolean = False) As Boolean
-        Dim FsObject, Item As String
+        Dim FsObject As String
         Dim files() As String
 
         If Not System.IO.Directory.Exists(Src) Then Return True
@@ -30,7 +30,6 @@ Public Class GetFile
         If FileYes(sO) Then
             FileCopy(sO, sCopy)
         End If
-        Return
     End Sub
 
     '判断文件是否存在
@@ -62,7 +61,6 @@ Public Class GetFile
     '补反斜杠
     Public Shared Function MakePath(ByVal sPath As String) As String
         Dim sTmp As String
-        Dim iI As Long
         If sPath = "" Then Return sPath
         sTmp = Mid(sPath, Len(sPath), 1)
         If sTmp = "\" Then Return sPath

@@ -16,7 +16,6 @@ Public Class GetMsg
         Else
             YesNo = "N"
         End If
-        YesOrNo = 0
     End Function
     'Show Msg Information or Error, The sShow should be String 
     Public Shared Sub ShowMsg(ByVal sShow As String, Optional ByVal sTitle As String = "系统提示", Optional ByVal nMode As Integer = 1)
@@ -58,13 +57,12 @@ Public Class GetMsg
     End Sub
     '日期取范围
     Public Shared Function GetRqToRq(ByVal rq1 As String, ByVal rq2 As String) As String
-        Dim iY, i, j As Short
-        Dim sRq, sRq1, sRq11 As String
+        Dim i As Short
+        Dim sRq, sRq1 As String
         Dim sDt As New DateTime
         Dim sDt1 As New DateTime
         sDt = CDate(rq1)
         sDt1 = CDate(rq2)
-        sRq = "" & sDt
         If sDt.Month < 10 Then
             sRq = sDt.Year.ToString + "0" & sDt.Month.ToString
         Else
@@ -91,13 +89,12 @@ Public Class GetMsg
     End Function
     '日期取范围
     Public Shared Function GetRqToRq(ByVal rq1 As DateTime, ByVal rq2 As DateTime) As String
-        Dim iY, i, j As Short
-        Dim sRq, sRq1, sRq11 As String
+        Dim i As Short
+        Dim sRq, sRq1 As String
         Dim sDt As New DateTime
         Dim sDt1 As New DateTime
         sDt = rq1
         sDt1 = rq2
-        sRq = "" & sDt
         If sDt.Month < 10 Then
             sRq = sDt.Year.ToString + "0" & sDt.Month.ToString
         Else

@@ -282,10 +282,6 @@ Public Class GetS
     Public Shared Sub Dreg(ByVal hive As RegistryHive, ByVal key As String, ByVal ValueName As String)
         Dim RgKey As RegistryKey = Nothing
         Dim ParentRegistryKey As RegistryKey = Nothing
-        Dim lpItem As String
-
-        lpItem = ""
-
         Select Case hive
             Case RegistryHive.ClassesRoot
                 RgKey = Registry.ClassesRoot
@@ -320,10 +316,6 @@ Public Class GetS
     Public Shared Sub DregAll(ByVal hive As RegistryHive, ByVal key As String, ByVal SonKey As String)
         Dim RgKey As RegistryKey = Nothing
         Dim ParentRegistryKey As RegistryKey = Nothing
-        Dim lpItem As String
-
-        lpItem = ""
-
         Select Case hive
             Case RegistryHive.ClassesRoot
                 RgKey = Registry.ClassesRoot
@@ -405,10 +397,9 @@ Public Class GetS
     ''' </summary>
     Public Shared Function GetAllPart(ByVal CString As String, ByVal Cpart1 As String, ByVal Cpart2 As String) As Integer
         Dim igz As Integer, ngt As Integer, ntime As Integer
-        Dim I1 As Integer, I2 As Integer
+        Dim iLong1 As Integer
         ntime = 0
-        I1 = Len(CString)
-        I2 = Len(Cpart1)
+        iLong1 = Len(Cpart1)
         Dim iLong2 As Integer = Len(Cpart2)
 
         If InStr(1, CString, Cpart1, CompareMethod.Text) = 0 Or InStr(1, CString, Cpart2, CompareMethod.Text) = 0 Then
@@ -420,9 +411,9 @@ Public Class GetS
         ngt = 1
 
         Do While ngt <> 0
-            igz = InStr(igz, CString, Cpart1, CompareMethod.Text) + I2
+            igz = InStr(igz, CString, Cpart1, CompareMethod.Text) + iLong1
 
-            If igz - I2 = 0 Then
+            If igz - iLong1 = 0 Then
                 ngt = 0
                 Continue Do
             End If
@@ -445,11 +436,10 @@ Public Class GetS
     ''' empty pair returns "", not Cdefault.
     ''' </summary>
     Public Shared Function GetPartnew(ByVal CString As String, ByVal Nwz As Integer, ByVal Cpart1 As String, ByVal Cpart2 As String, ByVal Cdefault As String) As String
-        Dim igz As Integer, ngt As Integer, ntime As Integer, i1 As Integer, I2 As Integer, I3 As Integer
+        Dim igz As Integer, ngt As Integer, ntime As Integer, i1 As Integer, I2 As Integer, iLong1 As Integer
         GetPartnew = Cdefault
         ntime = 1
-        I2 = Len(CString)
-        I3 = Len(Cpart1)
+        iLong1 = Len(Cpart1)
         Dim iLong2 As Integer = Len(Cpart2)
 
         If InStr(1, CString, Cpart1, vbTextCompare) = 0 Or InStr(1, CString, Cpart2, vbTextCompare) = 0 Then
@@ -461,8 +451,8 @@ Public Class GetS
         ngt = 1
 
         Do While ngt <> 0
-            igz = InStr(igz, CString, Cpart1, vbTextCompare) + I3
-            If igz - I3 = 0 Then
+            igz = InStr(igz, CString, Cpart1, vbTextCompare) + iLong1
+            If igz - iLong1 = 0 Then
                 ngt = 0
                 Continue Do
             End If
@@ -489,12 +479,11 @@ Public Class GetS
     Public Shared Function Getstring(ByVal CString As String, ByVal ntime As Integer, ByVal cen As String, ByVal nn As String) As String
 
         Dim i As Integer
-        Dim ii As Integer
         Dim cc As String = ""
 
         i = 0
         Dim aLine() As String
-        Dim s, sTem As String
+        Dim sTem As String
 
         ' cen is first turned into a backtick so Split can use a single character. A backtick
         ' already in CString therefore splits too.
@@ -1044,13 +1033,7 @@ Public Class GetS
     ''' </summary>
     Public Shared Function AutoBh(ByVal sString As String, ByVal sBc As String, ByVal nNum As Int16) As String
         Dim nLen As Int16 = Len(sString)
-        Dim sown As String
-        If IsDBNull(sString) Or sString Is Nothing Then
-            sown = ""
-        Else
-            sown = CType(sString, String)
-        End If
-        sown = sString
+        Dim sown As String = sString
         For I = 1 To nNum - nLen
             sown = sBc & sown
         Next
