@@ -8,10 +8,10 @@ Public Class Sql
     Public Shared Function MakeAllIsql(ByVal dCols As DataColumnCollection) As String
         '描述:构成所有字段
         Dim strInto As String = ""
-        Dim curRowIdx As Int16 = 0
-        Dim colCount As Int16 = dCols.Count - 1
-        For curRowIdx = 0 To colCount
-            strInto += dCols(curRowIdx).ColumnName & ","
+        Dim curColIdx As Int16 = 0
+        Dim lastColIdx As Int16 = dCols.Count - 1
+        For curColIdx = 0 To lastColIdx
+            strInto += dCols(curColIdx).ColumnName & ","
         Next
         If Not (strInto = "") Then
             strInto = Mid(strInto, 1, Len(strInto) - 1)
@@ -28,12 +28,12 @@ Public Class Sql
         Dim strInto As String = ""
         Dim strTc As String
         Try
-            Dim curRowIdx As Int16 = 0
-            Dim colCount As Int16 = dCols.Count - 1
-            For curRowIdx = 0 To colCount
-                strTc = GetS.GetPartnew(sDataType, curRowIdx + 1, "<", ">", "")
-                If strTc = "N" Then strInto += Trim(Str(dRow.Item(dCols(curRowIdx)))) & ","
-                If strTc = "V" Or strTc = "" Then strInto += QuoteSqlString(GetS.NullToEmptyString(dRow.Item(dCols(curRowIdx)))) & ","
+            Dim curColIdx As Int16 = 0
+            Dim lastColIdx As Int16 = dCols.Count - 1
+            For curColIdx = 0 To lastColIdx
+                strTc = GetS.GetPartnew(sDataType, curColIdx + 1, "<", ">", "")
+                If strTc = "N" Then strInto += Trim(Str(dRow.Item(dCols(curColIdx)))) & ","
+                If strTc = "V" Or strTc = "" Then strInto += QuoteSqlString(GetS.NullToEmptyString(dRow.Item(dCols(curColIdx)))) & ","
             Next
             If Not (strInto = "") Then
                 strInto = Mid(strInto, 1, Len(strInto) - 1)
@@ -61,11 +61,11 @@ Public Class Sql
         If colCount <= 0 Then Return "NOWHERE"
         Try
             xWhere = ""
-            Dim curRowIdx As Int16 = 0
-            For curRowIdx = 1 To colCount
-                tStr = GetS.Getstring(sOnlyid, curRowIdx, ",", "")
+            Dim curColIdx As Int16 = 0
+            For curColIdx = 1 To colCount
+                tStr = GetS.Getstring(sOnlyid, curColIdx, ",", "")
                 If tStr <> "" Then
-                    colTc = GetS.GetPartnew(sColType, curRowIdx, "<", ">", "")
+                    colTc = GetS.GetPartnew(sColType, curColIdx, "<", ">", "")
                     If colTc = "N" Then xWhere += tStr + "=" + Trim(Str(dRow.Item(tStr))) + "@"
                     If colTc = "V" Or colTc = "" Then
                         xWhere += tStr + "=" + QuoteSqlString(GetS.NullToEmptyString(dRow.Item(tStr))) + "@"
@@ -88,26 +88,26 @@ Public Class Sql
         'sOnlyid      唯一的字段,多个时用逗号分开
         'dCols        数据列
         '返回:类型字符串
-        Dim xWhere As String = ""
+        Dim xTypes As String = ""
         Dim tStr As String
         Dim colCount As Int16
         If sOnlyid = "" Then Return ""
         colCount = GetS.GetAll(sOnlyid, ",")
         If colCount <= 0 Then Return ""
         Try
-            xWhere = ""
-            Dim curRowIdx As Int16 = 0
-            For curRowIdx = 1 To colCount
-                tStr = GetS.Getstring(sOnlyid, curRowIdx, ",", "")
+            xTypes = ""
+            Dim curColIdx As Int16 = 0
+            For curColIdx = 1 To colCount
+                tStr = GetS.Getstring(sOnlyid, curColIdx, ",", "")
                 If tStr <> "" Then
-                    If UCase(dCols.Item(tStr).DataType.ToString) = UCase("system.Decimal") Then xWhere += "<N>"
-                    If UCase(dCols.Item(tStr).DataType.ToString) = UCase("system.String") Then xWhere += "<V>"
+                    If UCase(dCols.Item(tStr).DataType.ToString) = UCase("system.Decimal") Then xTypes += "<N>"
+                    If UCase(dCols.Item(tStr).DataType.ToString) = UCase("system.String") Then xTypes += "<V>"
                 End If
             Next
         Catch ex As Exception
             Throw New ApplicationException(ex.Message, ex)
         End Try
-        Return xWhere
+        Return xTypes
     End Function
 
 
