@@ -3,9 +3,7 @@ Imports System.Data.SqlClient
 Public Class BarCode
     '---将条码呈自动码-------------------------------------
     Public Shared Function getautotm(ByVal ctm As String) As String
-        Dim strid As String = LanriZo.BrivoRa.BarCode.getid(ctm)
-        Dim tm As String = ctm + strid
-        getautotm = tm
+        getautotm = ctm + getid(ctm)
     End Function
     '---求条码尾数---------------------------------------
     Public Shared Function getid(ByVal slabel As String) As String
@@ -18,7 +16,6 @@ Public Class BarCode
             strLabel = "0" & strLabel
             st = st + 1
         End If
-        n = 1
         For n = 1 To Len(strLabel) Step 1
             If Int(n / 2) = n / 2 Then
                 m = m + Asc(Mid(strLabel, n, 1)) - 48

@@ -70,7 +70,7 @@ Public Class GetFile
     '返回文件的后缀类型
     Public Shared Function GetFileEx(ByVal sFile As String) As String
         Dim i As Short
-        Dim sTmp, sRet As String
+        Dim sTmp As String
         sTmp = ""
         i = GetS.GetAll(sFile, "\")
         If i > 0 Then
@@ -78,19 +78,17 @@ Public Class GetFile
         Else
             sTmp = sFile
         End If
-        sRet = ""
         i = GetS.GetAll(sTmp, ".")
         If i <= 1 Then
             Return ""
         Else
-            sRet = GetS.Getstring(sTmp, i, ".", sTmp)
-            Return sRet
+            Return GetS.Getstring(sTmp, i, ".", sTmp)
         End If
     End Function
     '返回文件名
     Public Shared Function GetFileName(ByVal sFile As String, Optional ByVal sEx As String = "N") As String
         Dim i As Short
-        Dim sTmp, sRet As String
+        Dim sTmp As String
         i = GetS.GetAll(sFile, "\")
         If i <= 0 Then
             Return sFile
@@ -98,13 +96,11 @@ Public Class GetFile
             sTmp = ""
             sTmp = sTmp + GetS.Getstring(sFile, i, "\", sFile)
             If sEx = "N" Then
-                sRet = sTmp
                 i = GetS.GetAll(sTmp, ".")
                 If i <= 1 Then
                     Return sTmp
                 Else
-                    sRet = Mid(sTmp, 1, InStrRev(sTmp, ".") - 1)
-                    Return sRet
+                    Return Mid(sTmp, 1, InStrRev(sTmp, ".") - 1)
                 End If
             Else
                 Return sTmp

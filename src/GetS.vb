@@ -166,7 +166,6 @@ Public Class GetS
             Dim sReadValue As String
             Dim sValue As String
             Dim l As Long
-            Dim ret As String = ""
             sReadValue = New String(" ", 2048)
             ' VB marshals a ByVal String in a Declare so that the API's writes come back into
             ' sReadValue. The 2048 passed as nSize must not exceed the buffer length.
@@ -175,19 +174,16 @@ Public Class GetS
             ' Example: Name=Tom leaves "Tom", a null and spaces, so l = 4 and the result is "Tom".
             l = InStr(sReadValue, vbNullChar)
             sValue = Trim$(Mid(sReadValue, 1, l - 1))
-            ret = sValue
-            Return ret
+            Return sValue
         Else
             Dim sReadValue As String
             Dim sValue As String
             Dim l As Long
-            Dim ret As String = ""
             sReadValue = New String(" ", 2048)
             GetPrivateProfileString(Section, key, idefault, sReadValue, 2048, filename)
             l = InStr(sReadValue, vbNullChar)
             sValue = Trim$(Mid(sReadValue, 1, l - 1))
-            ret = sValue
-            Return ret
+            Return sValue
         End If
     End Function
 
@@ -580,7 +576,7 @@ Public Class GetS
     ''' </summary>
     Public Shared Function GetLastRq(ByVal sMonth As String) As String
         'sMonth:201109--->EnMonth='2011-09-01'
-        Dim EnMonth, CMonth, CM, Y, X, nMonth As String
+        Dim EnMonth, CMonth, CM, X, nMonth As String
         Dim sYear As String
         sYear = Mid(sMonth, 1, 4)
         nMonth = Mid(sMonth, 5, 2)
@@ -596,9 +592,7 @@ Public Class GetS
             EnMonth = CM
         Loop
 
-        Y = AddDate(EnMonth, -1)
-
-        GetLastRq = Y
+        GetLastRq = AddDate(EnMonth, -1)
     End Function
 
     ''' <summary>
@@ -895,9 +889,7 @@ Public Class GetS
     '添加天数，得到新日期
     Public Shared Function AddDate(ByVal sDay As String, ByVal nAdd As Double) As String
         Dim edate As DateTime = CDate(sDay)            '赋值
-        Dim sNewDay As String
-        sNewDay = Format(edate.AddDays(nAdd), "yyyy-MM-dd")   '得到新日期
-        AddDate = sNewDay
+        AddDate = Format(edate.AddDays(nAdd), "yyyy-MM-dd")   '得到新日期
     End Function
 
     ''' <summary>

@@ -24,7 +24,6 @@ Public Class Sql
         '描述:插入
         '参数:表名|字段类型|字段|数据行
         '返回:Sql字符串
-        Dim strSql As String
         Dim strInto As String = ""
         Dim strTc As String
         Try
@@ -42,8 +41,7 @@ Public Class Sql
         Catch ex As Exception
             Throw New ApplicationException(ex.Message, ex)
         End Try
-        strSql = " Insert Into " & sTable & "(" & sISql & ") Values (" & strInto & ")"
-        Return strSql
+        Return " Insert Into " & sTable & "(" & sISql & ") Values (" & strInto & ")"
     End Function
 
     Public Shared Function MakeWhere(ByVal sOnlyid As String, ByVal sColType As String, ByVal dRow As DataRow) As String
@@ -258,7 +256,6 @@ Public Class Sql
     Public Shared Function GetToTo(ByVal sField As String, ByVal sString As String, Optional ByVal sCut As String = "-", Optional ByVal iLen As Int16 = 0) As String
         '描述:生成范围
         '参数:iLen为条码的长度
-        Dim sWhere As String
         Dim sValue1 As String
         Dim sValue2 As String
         Dim iCount As Int16
@@ -266,7 +263,6 @@ Public Class Sql
         iCount = GetS.GetAll(sString, sCut)
         If iCount <> 2 Then Return sField & "=" & QuoteSqlString(sString)
 
-        sWhere = ""
         sValue1 = GetS.Getstring(sString, 1, sCut, "V")
         If UCase(sField) = "SPNO" Then
             If stmpS = "Y" Then sValue1 = GetS.BcString(sValue1, iLen, "0", "Q")
@@ -281,8 +277,7 @@ Public Class Sql
             If Not (iLen = 0) Then sValue2 = GetS.BcString(sValue2, iLen, "0", "Q")
         End If
 
-        sWhere = "(" & sField & ">=" & QuoteSqlString(sValue1) & " and " & sField & "<=" & QuoteSqlString(sValue2) & ")"
-        Return sWhere
+        Return "(" & sField & ">=" & QuoteSqlString(sValue1) & " and " & sField & "<=" & QuoteSqlString(sValue2) & ")"
     End Function
 
     Private Shared Function QuoteSqlString(ByVal sValue As String) As String
