@@ -200,7 +200,7 @@ Public Class GetS
     ''' </example>
     Public Overloads Shared Function WReg(ByVal ParentKeyHive As Microsoft.Win32.RegistryHive, ByVal SubKeyName As String, ByVal ValueName As String, ByVal Value As Object) As Boolean
 
-        Dim RegistryKeyTest As Microsoft.Win32.RegistryKey = Nothing
+        Dim SubRegistryKey As Microsoft.Win32.RegistryKey = Nothing
         Dim ParentRegistryKey As Microsoft.Win32.RegistryKey = Nothing
         Try
             Select Case ParentKeyHive
@@ -220,20 +220,20 @@ Public Class GetS
                     ParentRegistryKey = Microsoft.Win32.Registry.Users
             End Select
 
-            RegistryKeyTest = ParentRegistryKey.OpenSubKey(SubKeyName, True)
+            SubRegistryKey = ParentRegistryKey.OpenSubKey(SubKeyName, True)
 
-            If RegistryKeyTest Is Nothing Then
-                RegistryKeyTest = ParentRegistryKey.CreateSubKey(SubKeyName)
+            If SubRegistryKey Is Nothing Then
+                SubRegistryKey = ParentRegistryKey.CreateSubKey(SubKeyName)
             End If
 
             ' SetValue picks the registry type from the .NET type of Value, for example String as
             ' REG_SZ and Integer as REG_DWORD.
-            RegistryKeyTest.SetValue(ValueName, Value)
+            SubRegistryKey.SetValue(ValueName, Value)
             WReg = True
         Catch ex As Exception
             WReg = False
         Finally
-            If Not RegistryKeyTest Is Nothing Then RegistryKeyTest.Close()
+            If Not SubRegistryKey Is Nothing Then SubRegistryKey.Close()
         End Try
         Return WReg
     End Function
@@ -346,7 +346,7 @@ Public Class GetS
     ''' <param name="ErrInfo">错误信息</param>
     ''' <example>GetS.Rreg(Microsoft.Win32.RegistryHive.LocalMachine, "SOFTWARE\POS\Database", "OraConnStr")</example>
     Public Overloads Shared Function Rreg(ByVal Hive As Microsoft.Win32.RegistryHive, ByVal Key As String, ByVal ValueName As String, Optional ByRef ErrInfo As String = "") As String
-        Dim RegistryKeyTest As Microsoft.Win32.RegistryKey = Nothing
+        Dim SubRegistryKey As Microsoft.Win32.RegistryKey = Nothing
         Dim ParentRegistryKey As Microsoft.Win32.RegistryKey = Nothing
 
         Dim sReturn As String = ""
@@ -367,18 +367,18 @@ Public Class GetS
                 ParentRegistryKey = Microsoft.Win32.Registry.Users
         End Select
         Try
-            RegistryKeyTest = ParentRegistryKey.OpenSubKey(Key)
-            If Not (RegistryKeyTest Is Nothing) Then
+            SubRegistryKey = ParentRegistryKey.OpenSubKey(Key)
+            If Not (SubRegistryKey Is Nothing) Then
                 ' A missing value makes GetValue return Nothing, and CType keeps Nothing. The
                 ' check below treats Nothing as equal to "", so ErrInfo is set, but the caller
                 ' receives Nothing rather than "". A value that cannot convert to String throws
                 ' here, and its message goes to ErrInfo.
-                sReturn = CType(RegistryKeyTest.GetValue(ValueName), String)
+                sReturn = CType(SubRegistryKey.GetValue(ValueName), String)
             End If
         Catch exc As Exception
             ErrInfo = exc.Message
         Finally
-            If Not (RegistryKeyTest Is Nothing) Then RegistryKeyTest.Close()
+            If Not (SubRegistryKey Is Nothing) Then SubRegistryKey.Close()
             ' An existing value holding an empty string is also reported as not found.
             If ErrInfo = "" And sReturn = "" Then
                 ErrInfo = "No value found for requested registry key"
